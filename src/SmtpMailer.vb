@@ -16,6 +16,12 @@ Public Class SmtpMailer
     Private WithEvents objMailMan As Chilkat.MailMan
     Private msgPrefix As String
 
+    Public Sub New(ByVal target As Windows.Forms.Form, ByVal handler As Action(Of MailHelpers.StatusInfo))
+        formCrosTgt = target
+        statusCallback = New StatusUpdateHandler(AddressOf handler.Invoke)
+        objCrosData = New MailHelpers.StatusInfo
+    End Sub
+
     Public Sub SendMail()
         objMailMan = New Chilkat.MailMan
         ' Nothing else on MailMan is used unless this unlock succeeds. On failure only the result
