@@ -181,7 +181,7 @@ Public Class SmtpMailer
                             resultText = Strings.GetString(1105) & objMailMan.SmtpUsername & Strings.GetString(1172) & MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(472), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(1030), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(476) <> 0, EmbeddedBlobReader.ReadInt32(480) <> 0, "", errmsg)
                             errType = EmbeddedBlobReader.ReadInt32(484)
                         Else
-                            resultText = Strings.GetString(1181) & objMailMan.SmtpUsername & Strings.GetString(1172) & MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(488), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(1030), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(492) <> 0, EmbeddedBlobReader.ReadInt32(496) <> 0, "", errmsg)
+                            resultText = Strings.GetString(1181) & objMailMan.SmtpUsername & Strings.GetString(1172) & MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(488), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(1030), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(492) <> 0, EmbeddedBlobReader.ReadInt32(496) <> 0, "", errmsg) & Environment.NewLine & error_text
                             errType = EmbeddedBlobReader.ReadInt32(500)
                         End If
                         objMailMan = Nothing
