@@ -68,14 +68,14 @@ Public Class SmtpMailer
                 ' Invoke runs the handler on the window's thread and requires the window handle to
                 ' exist. DoEvents lets the window repaint between steps.
                 formCrosTgt.Invoke(statusCallback, objCrosData)
-                WinFormsSupport.AppLoop.DoEvents()
+                Windows.Forms.Application.DoEvents()
                 objMailMan = Nothing
             Else
                 If result = EmbeddedBlobReader.ReadInt32(232) Then
                     statusText = Strings.GetString(518)
                     objCrosData.statusMessage = Strings.GetString(518)
                     formCrosTgt.Invoke(statusCallback, objCrosData)
-                    WinFormsSupport.AppLoop.DoEvents()
+                    Windows.Forms.Application.DoEvents()
                     smtpHost = objMailMan.MxLookup(MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(244), MailHelpers.SettingRef), Strings.GetString(351), Strings.GetString(555), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(248) <> 0, EmbeddedBlobReader.ReadInt32(252) <> 0, "", errmsg))
                     ' In Visual Basic, comparing a String to Nothing is also true for an empty
                     ' string. So an empty lookup result counts as failure too.
@@ -94,7 +94,7 @@ Public Class SmtpMailer
                     errType = EmbeddedBlobReader.ReadInt32(280)
                     objCrosData.statusMessage = Strings.GetString(485)
                     formCrosTgt.Invoke(statusCallback, objCrosData)
-                    WinFormsSupport.AppLoop.DoEvents()
+                    Windows.Forms.Application.DoEvents()
                     objMailMan = Nothing
                 Else
                     textEncoding = CInt(MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(292), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(677), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(296) <> 0, EmbeddedBlobReader.ReadInt32(300) <> 0, "", errmsg))
@@ -108,7 +108,7 @@ Public Class SmtpMailer
                         statusText = Strings.GetString(714)
                         objCrosData.statusMessage = Strings.GetString(714)
                         formCrosTgt.Invoke(statusCallback, objCrosData)
-                        WinFormsSupport.AppLoop.DoEvents()
+                        Windows.Forms.Application.DoEvents()
                         bodyFormat = MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(328), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(761), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(332) <> 0, EmbeddedBlobReader.ReadInt32(336) <> 0, "", errmsg)
                         If bodyFormat = Strings.GetString(778) Then
                             '*** Convert to Multipart Alternative Mail Message*****************
@@ -156,7 +156,7 @@ Public Class SmtpMailer
                     msgPrefix = Strings.GetString(1074)
                     objCrosData.statusMessage = statusText
                     formCrosTgt.Invoke(statusCallback, objCrosData)
-                    WinFormsSupport.AppLoop.DoEvents()
+                    Windows.Forms.Application.DoEvents()
 
                     success = objMailMan.SendEmail(msg)
                     error_text = objMailMan.LastErrorText
@@ -172,7 +172,7 @@ Public Class SmtpMailer
                         errType = EmbeddedBlobReader.ReadInt32(456)
                         objCrosData.statusMessage = Strings.GetString(485)
                         formCrosTgt.Invoke(statusCallback, objCrosData)
-                        WinFormsSupport.AppLoop.DoEvents()
+                        Windows.Forms.Application.DoEvents()
                         objMailMan = Nothing
                     Else
                         If success = True Then
@@ -216,10 +216,10 @@ SendComplete:
         ' window update run on its own thread.
         objCrosData.statusMessage = msgPrefix & CStr(v.PercentDone) & Strings.GetString(1513)
         formCrosTgt.Invoke(statusCallback, objCrosData)
-        WinFormsSupport.AppLoop.DoEvents()
+        Windows.Forms.Application.DoEvents()
         If MailHelpers.VerboseLogging Then
             v.Abort = 0 'Specifies whether to abort the current method.  If set to 1 upon return, the method is aborted.
-            WinFormsSupport.AppLoop.DoEvents()
+            Windows.Forms.Application.DoEvents()
         End If
     End Sub
 
