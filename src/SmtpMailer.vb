@@ -36,7 +36,6 @@ Public Class SmtpMailer
         Dim smtpHost As String
         Dim mimeSource As String
         Dim resultText As String
-        Dim statusText As String
         Dim bodyFormat As String
 
         If success = False Then
@@ -72,7 +71,6 @@ Public Class SmtpMailer
                 objMailMan = Nothing
             Else
                 If result = EmbeddedBlobReader.ReadInt32(232) Then
-                    statusText = Strings.GetString(518)
                     objCrosData.statusMessage = Strings.GetString(518)
                     formCrosTgt.Invoke(statusCallback, objCrosData)
                     Windows.Forms.Application.DoEvents()
@@ -105,7 +103,6 @@ Public Class SmtpMailer
                         msg = New Chilkat.Email
                         msg.Body = MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(308), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(686), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(312) <> 0, EmbeddedBlobReader.ReadInt32(316) <> 0, Strings.GetString(695), errmsg)
                     Else
-                        statusText = Strings.GetString(714)
                         objCrosData.statusMessage = Strings.GetString(714)
                         formCrosTgt.Invoke(statusCallback, objCrosData)
                         Windows.Forms.Application.DoEvents()
@@ -149,12 +146,11 @@ Public Class SmtpMailer
                     ' The recipient is added with an empty display name.
                     msg.AddTo("", MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(436), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(1030), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(440) <> 0, EmbeddedBlobReader.ReadInt32(444) <> 0, "", errmsg))
 
-                    statusText = Strings.GetString(1041)
                     ' msgPrefix is set before SendEmail because OnPercentDone builds its progress
                     ' text from it. For example, at 45 percent it shows msgPrefix, then 45, then
                     ' the suffix string.
                     msgPrefix = Strings.GetString(1074)
-                    objCrosData.statusMessage = statusText
+                    objCrosData.statusMessage = Strings.GetString(1041)
                     formCrosTgt.Invoke(statusCallback, objCrosData)
                     Windows.Forms.Application.DoEvents()
 
@@ -162,10 +158,9 @@ Public Class SmtpMailer
                     error_text = objMailMan.LastErrorText
                     msg = Nothing
 
-                    Dim nadaNichts As Boolean
                     ' The connection is closed whether or not the send succeeded. The return value
                     ' is not checked.
-                    nadaNichts = objMailMan.CloseSmtpConnection
+                    objMailMan.CloseSmtpConnection()
 
                     If MailHelpers.VerboseLogging Then
                         resultText = Strings.GetString(485)
