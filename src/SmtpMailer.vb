@@ -27,9 +27,9 @@ Public Class SmtpMailer
         ' Nothing else on MailMan is used unless this unlock succeeds. On failure only the result
         ' is reported.
         Dim success As Boolean = objMailMan.UnlockComponent(Strings.GetString(182))
-        Dim result As Integer
+        Dim smtpMode As Integer
         Dim errType As Integer
-        Dim textEncoding As Integer
+        Dim messageSource As Integer
         Dim msg As Chilkat.Email
         Dim objMime As Chilkat.Mht
         Dim error_text As String
@@ -47,10 +47,10 @@ Public Class SmtpMailer
             ' ConnectTimeout is in seconds, so 3600 allows up to an hour to connect.
             objMailMan.HeartbeatMs = 1000
             objMailMan.ConnectTimeout = 3600
-            result = CInt(MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(140), MailHelpers.SettingRef), Strings.GetString(351), Strings.GetString(364), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(144) <> 0, EmbeddedBlobReader.ReadInt32(148) <> 0, "", errmsg))
-            ' Host, port, SSL and credentials are read only for these two result values. Otherwise
+            smtpMode = CInt(MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(140), MailHelpers.SettingRef), Strings.GetString(351), Strings.GetString(364), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(144) <> 0, EmbeddedBlobReader.ReadInt32(148) <> 0, "", errmsg))
+            ' Host, port, SSL and credentials are read only for these two smtpMode values. Otherwise
             ' they keep the MailMan defaults unless the MX lookup below sets the host.
-            If result = EmbeddedBlobReader.ReadInt32(152) Or result = EmbeddedBlobReader.ReadInt32(156) Then
+            If smtpMode = EmbeddedBlobReader.ReadInt32(152) Or smtpMode = EmbeddedBlobReader.ReadInt32(156) Then
                 objMailMan.SmtpHost = MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(160), MailHelpers.SettingRef), Strings.GetString(351), Strings.GetString(386), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(164) <> 0, EmbeddedBlobReader.ReadInt32(168) <> 0, "", errmsg)
                 objMailMan.SmtpPort = CInt(MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(172), MailHelpers.SettingRef), Strings.GetString(351), Strings.GetString(403), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(176) <> 0, EmbeddedBlobReader.ReadInt32(180) <> 0, "", errmsg))
                 objMailMan.SmtpSsl = CBool(MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(184), MailHelpers.SettingRef), Strings.GetString(351), Strings.GetString(420), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(188) <> 0, EmbeddedBlobReader.ReadInt32(192) <> 0, "", errmsg))
@@ -70,7 +70,7 @@ Public Class SmtpMailer
                 Windows.Forms.Application.DoEvents()
                 objMailMan = Nothing
             Else
-                If result = EmbeddedBlobReader.ReadInt32(232) Then
+                If smtpMode = EmbeddedBlobReader.ReadInt32(232) Then
                     objCrosData.statusMessage = Strings.GetString(518)
                     formCrosTgt.Invoke(statusCallback, objCrosData)
                     Windows.Forms.Application.DoEvents()
@@ -95,11 +95,11 @@ Public Class SmtpMailer
                     Windows.Forms.Application.DoEvents()
                     objMailMan = Nothing
                 Else
-                    textEncoding = CInt(MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(292), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(677), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(296) <> 0, EmbeddedBlobReader.ReadInt32(300) <> 0, "", errmsg))
+                    messageSource = CInt(MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(292), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(677), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(296) <> 0, EmbeddedBlobReader.ReadInt32(300) <> 0, "", errmsg))
                     ' This value gives a plain body from settings. Any other value loads the
                     ' message from EML, converting it from HTML first when the format setting
                     ' matches.
-                    If textEncoding = EmbeddedBlobReader.ReadInt32(304) Then
+                    If messageSource = EmbeddedBlobReader.ReadInt32(304) Then
                         msg = New Chilkat.Email
                         msg.Body = MailHelpers.GetSettingValue(CType(EmbeddedBlobReader.ReadInt32(308), MailHelpers.SettingRef), Strings.GetString(666), Strings.GetString(686), Strings.GetString(373), "", EmbeddedBlobReader.ReadInt32(312) <> 0, EmbeddedBlobReader.ReadInt32(316) <> 0, Strings.GetString(695), errmsg)
                     Else
