@@ -72,15 +72,12 @@ Namespace Chilkat
 
     Public Class Mht
         Public Property UseCids As Boolean
-        Public Property LastErrorText As String
 
         Public Function UnlockComponent(ByVal unlockCode As String) As Boolean
-            LastErrorText = MailMan.NotLicensed
             Return False
         End Function
 
         Public Function GetEML(ByVal url As String) As String
-            LastErrorText = MailMan.NotLicensed
             Return ""
         End Function
     End Class
